@@ -152,13 +152,13 @@ Partial Class Obsalia_User_OnlineReceipt
 
             ' A profile value of zero or below is stored as 0.
             If Me.Profile.CartID > 0 Then
-                Me.CartID = Integer.Parse(CStr(Me.Profile.CartID))
+                Me.CartID = Me.Profile.CartID
             Else
                 Me.CartID = 0
             End If
 
             If Me.Profile.SubmissionID > 0 Then
-                Me.SubmissionID = Integer.Parse(CStr(Me.Profile.SubmissionID))
+                Me.SubmissionID = Me.Profile.SubmissionID
             Else
                 Me.SubmissionID = 0
             End If
