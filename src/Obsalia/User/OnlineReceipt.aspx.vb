@@ -172,7 +172,7 @@ Partial Class Obsalia_User_OnlineReceipt
                 If pageLoadCount = 0 Then
                     ' Records one view and no click. btnTrackAd_Click records the opposite pair, 0
                     ' and 1.
-                    impressionPresenter.AddAdImpression(Convert.ToInt16(1), Me.Profile.UserName.ToString, Current.Request.Url.AbsoluteUri, "ObsaliaReview256x163.jpg", 1, 0)
+                    impressionPresenter.AddAdImpression(1S, Me.Profile.UserName, Current.Request.Url.AbsoluteUri, "ObsaliaReview256x163.jpg", 1, 0)
                     pageLoadCount = 1
                     If Not _isBannerTracked Then
                         Current.Response.Redirect("~/Errors/Default.aspx", False)
@@ -275,7 +275,7 @@ Partial Class Obsalia_User_OnlineReceipt
     ''' Records a click with no view. The target depends on _isBannerTracked as set by that call.
     ''' </summary>
     Protected Sub btnTrackAd_Click(sender As Object, e As ImageClickEventArgs)
-        impressionPresenter.AddAdImpression(Convert.ToInt16(1), Me.Profile.UserName.ToString, Current.Request.Url.AbsoluteUri, "ObsaliaReview256x163.jpg", 0, 1)
+        impressionPresenter.AddAdImpression(1S, Me.Profile.UserName, Current.Request.Url.AbsoluteUri, "ObsaliaReview256x163.jpg", 0, 1)
         If _isBannerTracked Then
             Current.Response.Redirect("http://www.tirebrand.example/tirereviews", False)
         Else
